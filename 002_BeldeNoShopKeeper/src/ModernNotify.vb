@@ -730,3 +730,105 @@ Public Class RefundTimeoutRemind
     End Function
 End Class
 #End Region
+
+#Region "Item"
+<Serializable()>
+Public Class ItemZeroStock
+    Inherits NotifyItemBase
+
+    Public Sub New()
+        MyBase.m_EventType = NotifyMessage.EVENT_TYPE.ItemZeroStock
+        MyBase.Message = "商品库存为零"
+    End Sub
+
+    Public Overrides Function BuildEmail(ByVal Account As Account, _
+                                         ByVal Item As NotifyItem) As MailMessage
+        Return MyBase.BuildItemEmail(Account, Item)
+    End Function
+
+    Public Overrides Function BuildSMS(ByVal Account As Account, _
+                                       ByVal Item As NotifyItem) As String
+        Return MyBase.BuildItemSMS(Account, Item)
+    End Function
+End Class
+
+<Serializable()>
+Public Class ItemSkuZeroStock
+    Inherits NotifyItemBase
+
+    Public Sub New()
+        MyBase.m_EventType = NotifyMessage.EVENT_TYPE.ItemSkuZeroStock
+        MyBase.Message = "商品SKU库存为零"
+    End Sub
+
+    Public Overrides Function BuildEmail(ByVal Account As Account, _
+                                         ByVal Item As NotifyItem) As MailMessage
+        Return MyBase.BuildItemEmail(Account, Item)
+    End Function
+
+    Public Overrides Function BuildSMS(ByVal Account As Account, _
+                                       ByVal Item As NotifyItem) As String
+        Return MyBase.BuildItemSMS(Account, Item)
+    End Function
+End Class
+
+<Serializable()>
+Public Class ItemPunishDelete
+    Inherits NotifyItemBase
+
+    Public Sub New()
+        MyBase.m_EventType = NotifyMessage.EVENT_TYPE.ItemPunishDelete
+        MyBase.Message = "商品被违规删除"
+    End Sub
+
+    Public Overrides Function BuildEmail(ByVal Account As Account, _
+                                         ByVal Item As NotifyItem) As MailMessage
+        Return MyBase.BuildItemEmail(Account, Item)
+    End Function
+
+    Public Overrides Function BuildSMS(ByVal Account As Account, _
+                                       ByVal Item As NotifyItem) As String
+        Return MyBase.BuildItemSMS(Account, Item)
+    End Function
+End Class
+
+<Serializable()>
+Public Class ItemPunishDownshelf
+    Inherits NotifyItemBase
+
+    Public Sub New()
+        MyBase.m_EventType = NotifyMessage.EVENT_TYPE.ItemPunishDownshelf
+        MyBase.Message = "商品被违规下架"
+    End Sub
+
+    Public Overrides Function BuildEmail(ByVal Account As Account, _
+                                         ByVal Item As NotifyItem) As MailMessage
+        Return MyBase.BuildItemEmail(Account, Item)
+    End Function
+
+    Public Overrides Function BuildSMS(ByVal Account As Account, _
+                                       ByVal Item As NotifyItem) As String
+        Return MyBase.BuildItemSMS(Account, Item)
+    End Function
+End Class
+
+<Serializable()>
+Public Class ItemPunishCC
+    Inherits NotifyItemBase
+
+    Public Sub New()
+        MyBase.m_EventType = NotifyMessage.EVENT_TYPE.ItemPunishCc
+        MyBase.Message = "商品被违规屏蔽"
+    End Sub
+
+    Public Overrides Function BuildEmail(ByVal Account As Account, _
+                                         ByVal Item As NotifyItem) As MailMessage
+        Return MyBase.BuildItemEmail(Account, Item)
+    End Function
+
+    Public Overrides Function BuildSMS(ByVal Account As Account, _
+                                       ByVal Item As NotifyItem) As String
+        Return MyBase.BuildItemSMS(Account, Item)
+    End Function
+End Class
+#End Region

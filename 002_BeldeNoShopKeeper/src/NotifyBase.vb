@@ -160,6 +160,61 @@ Public MustInherit Class NotifyItemBase
 
     Protected Sub New()
     End Sub
+
+#Region "Format the output"
+    ''' <summary>
+    ''' The mail of every item alert: the refund alerts' table with the shop, the item's title,
+    ''' quantity and modified date, and Message as the subject's heading.
+    ''' </summary>
+    Protected Function BuildItemEmail(ByVal Account As Account, ByVal Item As TOP.Domain.NotifyItem) As MailMessage
+        Dim body As New Text.StringBuilder("")
+        Dim LEFT_WIDTH As Integer = 60
+        Dim LEFT_BACKCOLOR As String = "#0070C0"
+
+        body.Append("<html><head><style><!--body{ font-family: Tahoma; font-size: 10pt }" & _
+                    " table{ font-family: Tahoma; font-size: 10pt }--></style></head>")
+        body.Append("<body>")
+        body.Append("<table border=""0"" width=""100%""  cellpadding=2 cellspacing=2>")
+
+        body.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", LEFT_WIDTH, LEFT_BACKCOLOR, "交易店铺"))
+        body.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", Account.UserNick))
+
+        body.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", LEFT_WIDTH, LEFT_BACKCOLOR, "商品标题"))
+        body.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", Item.Title))
+
+        body.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", LEFT_WIDTH, LEFT_BACKCOLOR, "商品数量"))
+        body.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", Item.Num))
+
+        body.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", LEFT_WIDTH, LEFT_BACKCOLOR, "修改日期"))
+        body.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", TOP.Util.Helper.ParseTaoBaoTime(Item.Modified).ToString("yy年M月d日H时m分")))
+
+        body.Append("</table>")
+        body.Append("</body></html>")
+
+        Dim Mail As New MailMessage
+        For Each recipient In MailRecipients()
+            Mail.To.Add(recipient)
+        Next
+        Mail.IsBodyHtml = True
+        Mail.Body = body.ToString
+        Mail.Subject = String.Format("{0} - {1}", Account.UserNick, Message)
+        Return Mail
+    End Function
+
+    ''' <summary>
+    ''' Message as the heading, then a line a row of the mail's table.
+    ''' </summary>
+    Protected Function BuildItemSMS(ByVal Account As Account, ByVal Item As TOP.Domain.NotifyItem) As String
+        Dim SMS As New Text.StringBuilder()
+
+        SMS.AppendLine(Message)
+        SMS.AppendLine(String.Format("交易店铺：{0}", Account.UserNick))
+        SMS.AppendLine(String.Format("商品标题：{0}", Item.Title))
+        SMS.AppendLine(String.Format("商品数量：{0}", Item.Num))
+        SMS.AppendLine(String.Format("修改日期：{0}", TOP.Util.Helper.ParseTaoBaoTime(Item.Modified).ToString("yy年M月d日H时m分")))
+        Return SMS.ToString()
+    End Function
+#End Region
 End Class
 
 <Serializable()> _

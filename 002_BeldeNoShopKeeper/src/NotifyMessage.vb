@@ -79,6 +79,7 @@ Public Class NotifyMessage
         TradeBuyerPay
         TradeSuccess
 
+        RateGood
         RateNeutral
         RateBad
     End Enum

@@ -641,6 +641,21 @@ Public Class ShopGuardian
 
     Public Function DeepCopy() As ShopGuardian
         Dim CopyShopGuardian As ShopGuardian = Me.MemberwiseClone
+        CopyShopGuardian.Hostility = New Hostility With {.MaxValue = Hostility.MaxValue, .Enabled = Hostility.Enabled}
+        CopyShopGuardian.Friendliness = New Friendliness With {.MinValue = Friendliness.MinValue, .Enabled = Friendliness.Enabled}
+        CopyShopGuardian.AccountAge = New AccountAge With {.MinDays = AccountAge.MinDays, .Enabled = AccountAge.Enabled}
+        CopyShopGuardian.BuyerScore = New BuyerScore With {.MinValue = BuyerScore.MinValue, .Enabled = BuyerScore.Enabled}
+        CopyShopGuardian.MaxOpenTrade = New MaxOpenItem With {.MaxValue = MaxOpenTrade.MaxValue, .Enabled = MaxOpenTrade.Enabled}
+        CopyShopGuardian.MaxOpenItem = New MaxOpenTrade With {.MaxValue = MaxOpenItem.MaxValue, .Enabled = MaxOpenItem.Enabled}
+        CopyShopGuardian.MaxOpenValue = New MaxOpenValue With {.MaxValue = MaxOpenValue.MaxValue, .Enabled = MaxOpenValue.Enabled}
+        CopyShopGuardian.SingleLimit = New SingleLimit With {.MaxValue = SingleLimit.MaxValue, .Enabled = SingleLimit.Enabled, .Message = SingleLimit.Message}
+        CopyShopGuardian.CloseDuetoBuyer = New CloseDuetoBuyer With {.Text = CloseDuetoBuyer.Text, .Allowed = CloseDuetoBuyer.Allowed}
+        CopyShopGuardian.CloseDuetoTrade = New CloseDuetoTrade With {.Text = CloseDuetoTrade.Text, .Allowed = CloseDuetoTrade.Allowed}
+        CopyShopGuardian.CloseDueToBlackList = New CloseDuetoBlackList With {.Text = CloseDueToBlackList.Text, .Allowed = CloseDueToBlackList.Allowed}
+        CopyShopGuardian.OpenDuetoAliPay = New OpenDuetoAliPay With {.MinValue = OpenDuetoAliPay.MinValue, .Allowed = OpenDuetoAliPay.Allowed}
+        CopyShopGuardian.SafetyStock = New SafetyStock With {.SafetyStock = SafetyStock.SafetyStock, .MinStock = SafetyStock.MinStock, .Enabled = SafetyStock.Enabled}
+        CopyShopGuardian.TangibleGoodsReply = New WWAutoReply(TangibleGoodsReply.Allowed, TangibleGoodsReply.Text)
+        CopyShopGuardian.IntangibleGoodsReply = New WWAutoReply(IntangibleGoodsReply.Allowed, IntangibleGoodsReply.Text)
 
         Return CopyShopGuardian
     End Function

@@ -197,6 +197,21 @@ Option Strict On
     O = DirectCast(MemberwiseClone(), SmsNotify)
     O.Fetion = Fetion.DeepCopy
     O.SMTP = SMTP.DeepCopy
+    O.ItemZeroStock = DirectCast(ItemZeroStock.DeepCopy, ItemZeroStock)
+    O.ItemSkuZeroStock = DirectCast(ItemSkuZeroStock.DeepCopy, ItemSkuZeroStock)
+    O.ItemPunishDelete = DirectCast(ItemPunishDelete.DeepCopy, ItemPunishDelete)
+    O.ItemPunishDownshelf = DirectCast(ItemPunishDownshelf.DeepCopy, ItemPunishDownshelf)
+    O.ItemPunishCC = DirectCast(ItemPunishCC.DeepCopy, ItemPunishCC)
+    O.RefundCreated = DirectCast(RefundCreated.DeepCopy, RefundCreated)
+    O.RefundBuyerModifyAgreement = DirectCast(RefundBuyerModifyAgreement.DeepCopy, RefundBuyerModifyAgreement)
+    O.RefundBuyerReturnGoods = DirectCast(RefundBuyerReturnGoods.DeepCopy, RefundBuyerReturnGoods)
+    O.RefundTimeoutRemind = DirectCast(RefundTimeoutRemind.DeepCopy, RefundTimeoutRemind)
+    O.TradeCreate = DirectCast(TradeCreate.DeepCopy, TradeCreate)
+    O.TradeClose = DirectCast(TradeClose.DeepCopy, TradeClose)
+    O.TradeBuyerPay = DirectCast(TradeBuyerPay.DeepCopy, TradeBuyerPay)
+    O.TradeSuccess = DirectCast(TradeSuccess.DeepCopy, TradeSuccess)
+    O.RateNeutral = DirectCast(RateNeutral.DeepCopy, RateNeutral)
+    O.RateBad = DirectCast(RateBad.DeepCopy, RateBad)
     Return O
   End Function
 
@@ -298,6 +313,16 @@ End Class
     Dim O As SMTPConf
     O = DirectCast(MemberwiseClone(), SMTPConf)
     Return O
+  End Function
+
+End Class
+
+<Serializable()> Public Class FetionConf
+  Public Sub New()
+  End Sub
+
+  Public Function DeepCopy() As FetionConf
+    Return DirectCast(MemberwiseClone(), FetionConf)
   End Function
 
 End Class
