@@ -1,7 +1,6 @@
-''' <summary>
-''' Data classes of the trading platform's client library, which is not to be had here: only the
-''' members the alerts read. Times and money come from the platform as text.
-''' </summary>
+' Stand-in for the trading platform's client library, which is not to be had here: its data
+' classes with only the members the alerts read, and its time parser. Times and money come from
+' the platform as text.
 Namespace Global.BeldeNo.TOP.Domain
     Public Class Trade
         Public Property Title As String

@@ -82,12 +82,14 @@ Public Class SettingsTests
     Public Sub DeepCopyLeavesTheOriginalAlone()
         Dim Notify As New SmsNotify
         Dim Guardian As New ShopGuardian
+        Guardian.Hostility.MaxValue = 3
 
         Dim NotifyCopy = Notify.DeepCopy()
         NotifyCopy.TradeCreate.NeedSMS = True
         NotifyCopy.ItemPunishCC.EmailRecipient = "boss@shop.example"
         NotifyCopy.SMTP.Server = "mail.example"
         Dim GuardianCopy = Guardian.DeepCopy()
+        Assert.Equal(3, GuardianCopy.Hostility.MaxValue)
         GuardianCopy.Hostility.MaxValue = 9
         GuardianCopy.SafetyStock.MinStock = 1
         GuardianCopy.SingleLimit.Message = "限购"
@@ -96,11 +98,10 @@ Public Class SettingsTests
         Assert.False(Notify.TradeCreate.NeedSMS)
         Assert.Equal("", Notify.ItemPunishCC.EmailRecipient)
         Assert.Null(Notify.SMTP.Server)
-        Assert.Equal(1, Guardian.Hostility.MaxValue)
+        Assert.Equal(3, Guardian.Hostility.MaxValue)
         Assert.Equal(10, Guardian.SafetyStock.MinStock)
         Assert.Equal("超过限购额", Guardian.SingleLimit.Message)
         Assert.StartsWith("尊敬的买家", Guardian.TangibleGoodsReply.Text)
         Assert.Equal(NotifyMessage.EVENT_TYPE.TradeCreate, NotifyCopy.TradeCreate.EventType)
-        Assert.Equal(Guardian.Friendliness.MinValue, GuardianCopy.Friendliness.MinValue)
     End Sub
 End Class
