@@ -412,8 +412,8 @@ Public Class ShopGuardian
     Private m_Friendliness As Friendliness
     Private m_AccountAge As AccountAge
     Private m_BuyerScore As BuyerScore
-    Private m_MaxOpenTrade As MaxOpenItem
-    Private m_MaxOpenItem As MaxOpenTrade
+    Private m_MaxOpenTrade As MaxOpenTrade
+    Private m_MaxOpenItem As MaxOpenItem
     Private m_MaxOpenValue As MaxOpenValue
     Private m_SingleLimit As SingleLimit
     Private m_CloseDuetoBuyer As CloseDuetoBuyer
@@ -437,8 +437,8 @@ Public Class ShopGuardian
         Me.m_Friendliness = New Friendliness
         Me.m_AccountAge = New AccountAge
         Me.m_BuyerScore = New BuyerScore
-        Me.m_MaxOpenTrade = New MaxOpenItem
-        Me.m_MaxOpenItem = New MaxOpenTrade
+        Me.m_MaxOpenTrade = New MaxOpenTrade
+        Me.m_MaxOpenItem = New MaxOpenItem
         Me.m_MaxOpenValue = New MaxOpenValue
         Me.m_SingleLimit = New SingleLimit
         Me.m_CloseDuetoBuyer = New CloseDuetoBuyer
@@ -523,20 +523,20 @@ Public Class ShopGuardian
         End Set
     End Property
 
-    Public Property MaxOpenTrade() As MaxOpenItem
+    Public Property MaxOpenTrade() As MaxOpenTrade
         Get
             Return Me.m_MaxOpenTrade
         End Get
-        Set(ByVal value As MaxOpenItem)
+        Set(ByVal value As MaxOpenTrade)
             Me.m_MaxOpenTrade = value
         End Set
     End Property
 
-    Public Property MaxOpenItem() As MaxOpenTrade
+    Public Property MaxOpenItem() As MaxOpenItem
         Get
             Return Me.m_MaxOpenItem
         End Get
-        Set(ByVal value As MaxOpenTrade)
+        Set(ByVal value As MaxOpenItem)
             Me.m_MaxOpenItem = value
         End Set
     End Property
@@ -645,8 +645,8 @@ Public Class ShopGuardian
         CopyShopGuardian.Friendliness = New Friendliness With {.MinValue = Friendliness.MinValue, .Enabled = Friendliness.Enabled}
         CopyShopGuardian.AccountAge = New AccountAge With {.MinDays = AccountAge.MinDays, .Enabled = AccountAge.Enabled}
         CopyShopGuardian.BuyerScore = New BuyerScore With {.MinValue = BuyerScore.MinValue, .Enabled = BuyerScore.Enabled}
-        CopyShopGuardian.MaxOpenTrade = New MaxOpenItem With {.MaxValue = MaxOpenTrade.MaxValue, .Enabled = MaxOpenTrade.Enabled}
-        CopyShopGuardian.MaxOpenItem = New MaxOpenTrade With {.MaxValue = MaxOpenItem.MaxValue, .Enabled = MaxOpenItem.Enabled}
+        CopyShopGuardian.MaxOpenTrade = New MaxOpenTrade With {.MaxValue = MaxOpenTrade.MaxValue, .Enabled = MaxOpenTrade.Enabled}
+        CopyShopGuardian.MaxOpenItem = New MaxOpenItem With {.MaxValue = MaxOpenItem.MaxValue, .Enabled = MaxOpenItem.Enabled}
         CopyShopGuardian.MaxOpenValue = New MaxOpenValue With {.MaxValue = MaxOpenValue.MaxValue, .Enabled = MaxOpenValue.Enabled}
         CopyShopGuardian.SingleLimit = New SingleLimit With {.MaxValue = SingleLimit.MaxValue, .Enabled = SingleLimit.Enabled, .Message = SingleLimit.Message}
         CopyShopGuardian.CloseDuetoBuyer = New CloseDuetoBuyer With {.Text = CloseDuetoBuyer.Text, .Allowed = CloseDuetoBuyer.Allowed}
