@@ -33,7 +33,7 @@ Public Class RateGood
         ' Trade.Orders must hold at least one entry, or this line throws. Quantity and unit
         ' price come from the first order only, so other orders in the same trade are not
         ' listed.
-        Dim firstTrade As TOP.Domain.Order = Trade.Orders(0)
+        Dim firstOrder As TOP.Domain.Order = Trade.Orders(0)
 
         sb.Append("<html><head><style><!--body{ font-family: Tahoma; font-size: 10pt } table{ font-family: Tahoma; font-size: 10pt }--></style></head>")
         sb.Append("<body>")
@@ -51,10 +51,10 @@ Public Class RateGood
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.ItemTitle)))
 
         sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品数量"))
-        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstTrade.Num))
+        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Num))
 
         sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品单价"))
-        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstTrade.Price))
+        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Price))
 
         sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易日期"))
         ' Two-digit year, 24-hour clock, no leading zeros, so minute 7 prints as "7分" and not
@@ -162,7 +162,7 @@ Public Class RateNeutral
         Dim tdwidht As Integer = 60
         Dim tdBgcolor As String = "#0070C0"
         ' Throws on an empty Orders list, and only the first order is shown.
-        Dim firstTrade As TOP.Domain.Order = Trade.Orders(0)
+        Dim firstOrder As TOP.Domain.Order = Trade.Orders(0)
 
         sb.Append("<html><head><style><!--body{ font-family: Tahoma; font-size: 10pt } table{ font-family: Tahoma; font-size: 10pt }--></style></head>")
         sb.Append("<body>")
@@ -178,10 +178,10 @@ Public Class RateNeutral
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.ItemTitle)))
 
         sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品数量"))
-        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstTrade.Num))
+        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Num))
 
         sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品单价"))
-        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstTrade.Price))
+        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Price))
 
         sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易日期"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", TOP.Util.Helper.ParseTaoBaoTime(Trade.Created).ToString("yy年M月d日H时m分")))
@@ -279,7 +279,7 @@ Public Class RateBad
         Dim tdwidht As Integer = 60
         Dim tdBgcolor As String = "#0070C0"
         ' Throws on an empty Orders list, and only the first order is shown.
-        Dim firstTrade As TOP.Domain.Order = Trade.Orders(0)
+        Dim firstOrder As TOP.Domain.Order = Trade.Orders(0)
 
         sb.Append("<html><head><style><!--body{ font-family: Tahoma; font-size: 10pt } table{ font-family: Tahoma; font-size: 10pt }--></style></head>")
         sb.Append("<body>")
@@ -295,10 +295,10 @@ Public Class RateBad
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.ItemTitle)))
 
         sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品数量"))
-        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstTrade.Num))
+        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Num))
 
         sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品单价"))
-        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstTrade.Price))
+        sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Price))
 
         sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易日期"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", TOP.Util.Helper.ParseTaoBaoTime(Trade.Created).ToString("yy年M月d日H时m分")))
