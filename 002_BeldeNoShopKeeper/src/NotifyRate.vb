@@ -28,7 +28,7 @@ Public Class RateGood
                                    ByVal Trade As TOP.Domain.Trade, _
                                    ByVal TradeRate As TOP.Domain.TradeRate) As String
         Dim sb As New StringBuilder("")
-        Dim tdwidht As Integer = 60
+        Dim tdWidth As Integer = 60
         Dim tdBgcolor As String = "#0070C0"
         ' Trade.Orders must hold at least one entry, or this line throws. Quantity and unit
         ' price come from the first order only, so other orders in the same trade are not
@@ -41,41 +41,41 @@ Public Class RateGood
 
         ' The shop row shows Trade.Title. Refund alerts fill the same row from
         ' Account.UserNick.
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易店铺"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "交易店铺"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.Title)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "买家昵称"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "买家昵称"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.Nick)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品标题"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品标题"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.ItemTitle)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品数量"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品数量"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Num))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品单价"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品单价"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Price))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易日期"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "交易日期"))
         ' Two-digit year, 24-hour clock, no leading zeros, so minute 7 prints as "7分" and not
         ' "07分".
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", TOP.Util.Helper.ParseTaoBaoTime(Trade.Created).ToString("yy年M月d日H时m分")))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "评价结果"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "评价结果"))
         ' This row follows TradeRate.Result, not the class's event type. RateGood given a
         ' "bad" rating prints 差评 here.
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", RateResult(TradeRate.Result)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "评价内容"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "评价内容"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.Content)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "签收人"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "签收人"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.ReceiverName)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "签收人手机"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "签收人手机"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.ReceiverMobile)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "签收人固话"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "签收人固话"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.ReceiverPhone)))
 
         sb.Append("</table>")
@@ -159,7 +159,7 @@ Public Class RateNeutral
                                    ByVal Trade As TOP.Domain.Trade, _
                                    ByVal TradeRate As TOP.Domain.TradeRate) As String
         Dim sb As New StringBuilder("")
-        Dim tdwidht As Integer = 60
+        Dim tdWidth As Integer = 60
         Dim tdBgcolor As String = "#0070C0"
         ' Throws on an empty Orders list, and only the first order is shown.
         Dim firstOrder As TOP.Domain.Order = Trade.Orders(0)
@@ -168,38 +168,38 @@ Public Class RateNeutral
         sb.Append("<body>")
         sb.Append("<table border=""0"" width=""100%""  cellpadding=2 cellspacing=2>")
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易店铺"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "交易店铺"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.Title)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "买家昵称"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "买家昵称"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.Nick)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品标题"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品标题"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.ItemTitle)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品数量"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品数量"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Num))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品单价"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品单价"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Price))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易日期"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "交易日期"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", TOP.Util.Helper.ParseTaoBaoTime(Trade.Created).ToString("yy年M月d日H时m分")))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "评价结果"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "评价结果"))
         ' This row follows TradeRate.Result, not the class's event type.
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", RateResult(TradeRate.Result)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "评价内容"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "评价内容"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.Content)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "签收人"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "签收人"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.ReceiverName)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "签收人手机"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "签收人手机"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.ReceiverMobile)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "签收人固话"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "签收人固话"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.ReceiverPhone)))
 
         sb.Append("</table>")
@@ -276,7 +276,7 @@ Public Class RateBad
                                    ByVal Trade As TOP.Domain.Trade, _
                                    ByVal TradeRate As TOP.Domain.TradeRate) As String
         Dim sb As New StringBuilder("")
-        Dim tdwidht As Integer = 60
+        Dim tdWidth As Integer = 60
         Dim tdBgcolor As String = "#0070C0"
         ' Throws on an empty Orders list, and only the first order is shown.
         Dim firstOrder As TOP.Domain.Order = Trade.Orders(0)
@@ -285,38 +285,38 @@ Public Class RateBad
         sb.Append("<body>")
         sb.Append("<table border=""0"" width=""100%""  cellpadding=2 cellspacing=2>")
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易店铺"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "交易店铺"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.Title)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "买家昵称"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "买家昵称"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.Nick)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品标题"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品标题"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.ItemTitle)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品数量"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品数量"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Num))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品单价"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品单价"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", firstOrder.Price))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易日期"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "交易日期"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", TOP.Util.Helper.ParseTaoBaoTime(Trade.Created).ToString("yy年M月d日H时m分")))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "评价结果"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "评价结果"))
         ' This row follows TradeRate.Result, not the class's event type.
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", RateResult(TradeRate.Result)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "评价内容"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "评价内容"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(TradeRate.Content)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "签收人"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "签收人"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.ReceiverName)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "签收人手机"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "签收人手机"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.ReceiverMobile)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "签收人固话"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "签收人固话"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Trade.ReceiverPhone)))
 
         sb.Append("</table>")

@@ -21,46 +21,46 @@ Public Class RefundBuyerModifyAgreement
 #Region "HTML Formatted Output"
     Private Function BuildMailBody(ByVal Account As Account, ByVal Refund As TOP.Domain.Refund) As String
         Dim sb As New StringBuilder("")
-        Dim tdwidht As Integer = 60
+        Dim tdWidth As Integer = 60
         Dim tdBgcolor As String = "#0070C0"
 
         sb.Append("<html><head><style><!--body{ font-family: Tahoma; font-size: 10pt } table{ font-family: Tahoma; font-size: 10pt }--></style></head>")
         sb.Append("<body>")
         sb.Append("<table border=""0"" width=""100%""  cellpadding=2 cellspacing=2>")
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易店铺"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "交易店铺"))
         ' The shop row comes from Account.UserNick, whereas rating alerts use Trade.Title.
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Account.UserNick)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "买家昵称"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "买家昵称"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Refund.BuyerNick)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "创建日期"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "创建日期"))
         ' Two-digit year, 24-hour clock and no leading zeros, the same format the rating mails
         ' use.
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", TOP.Util.Helper.ParseTaoBaoTime(Refund.Created).ToString("yy年M月d日H时m分")))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品标题"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品标题"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Refund.Title)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品数量"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品数量"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", Refund.Num))
 
         ' 退款原因 退款说明
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "退款原因"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "退款原因"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Refund.Reason)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "退款说明"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "退款说明"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Refund.Desc)))
 
         ' 货物状态
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "货物状态"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "货物状态"))
         ' Codes outside the three known goods states print as 未知货物状态, so an unexpected code
         ' still yields a row.
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", GoodStatus(Refund.GoodStatus)))
 
         ' 退款状态
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "退款状态"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "退款状态"))
         ' Unknown refund codes print as 未知退款状态.
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", RefundStatus(Refund.Status)))
 
@@ -131,41 +131,41 @@ Public Class RefundBuyerReturnGoods
 #Region "HTML Formatted Output"
     Private Function BuildMailBody(ByVal Account As Account, ByVal Refund As TOP.Domain.Refund) As String
         Dim sb As New StringBuilder("")
-        Dim tdwidht As Integer = 60
+        Dim tdWidth As Integer = 60
         Dim tdBgcolor As String = "#0070C0"
 
         sb.Append("<html><head><style><!--body{ font-family: Tahoma; font-size: 10pt } table{ font-family: Tahoma; font-size: 10pt }--></style></head>")
         sb.Append("<body>")
         sb.Append("<table border=""0"" width=""100%""  cellpadding=2 cellspacing=2>")
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "交易店铺"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "交易店铺"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Account.UserNick)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "买家昵称"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "买家昵称"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Refund.BuyerNick)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "创建日期"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "创建日期"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", TOP.Util.Helper.ParseTaoBaoTime(Refund.Created).ToString("yy年M月d日H时m分")))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品标题"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品标题"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Refund.Title)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "商品数量"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "商品数量"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", Refund.Num))
 
         ' 退款原因 退款说明
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "退款原因"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "退款原因"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Refund.Reason)))
 
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "退款说明"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "退款说明"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", System.Net.WebUtility.HtmlEncode(Refund.Desc)))
 
         ' 货物状态
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "货物状态"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "货物状态"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", GoodStatus(Refund.GoodStatus)))
 
         ' 退款状态
-        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdwidht, tdBgcolor, "退款状态"))
+        sb.Append(String.Format("<tr><td width={0} bgcolor=""{1}""><b><font color=""#FFFFFF"">{2}</font></b></td>", tdWidth, tdBgcolor, "退款状态"))
         sb.Append(String.Format("<td bgColor=""#ccffff"">{0}</td></tr>", RefundStatus(Refund.Status)))
 
         sb.Append("</table>")
