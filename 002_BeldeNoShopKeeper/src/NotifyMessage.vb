@@ -5,7 +5,7 @@
 Public Class NotifyMessage
     Inherits PipeMessageBase
 
-    Private m_ButerNick As String
+    Private m_BuyerNick As String
     Private m_ItemTitle As String
     Private m_Message As String
     Private m_EventType As EVENT_TYPE
@@ -23,10 +23,10 @@ Public Class NotifyMessage
 
     Public Property BuyerNick() As String
         Get
-            Return m_ButerNick
+            Return m_BuyerNick
         End Get
         Set(ByVal value As String)
-            m_ButerNick = value
+            m_BuyerNick = value
         End Set
     End Property
 
